@@ -166,9 +166,13 @@ Public Class OBJFlash
         ' (Transparent); otherwise a 70-alpha black shows the page through, as the published
         ' object would.
         If m_wmode <> 2 And m_overwritebggcolor Then
-            graf.FillRectangle(New SolidBrush(m_bgcolor), xi, yi, wi, hi)
+            Using brush As New SolidBrush(m_bgcolor)
+                graf.FillRectangle(brush, xi, yi, wi, hi)
+            End Using
         Else
-            graf.FillRectangle(New SolidBrush(Color.FromArgb(70, 0, 0, 0)), xi, yi, wi, hi)
+            Using brush As New SolidBrush(Color.FromArgb(70, 0, 0, 0))
+                graf.FillRectangle(brush, xi, yi, wi, hi)
+            End Using
         End If
         ' One pixel is subtracted so the border stays inside the wi by hi area.
         graf.DrawRectangle(Pens.Black, xi, yi, wi - 1, hi - 1)
