@@ -129,8 +129,7 @@ Public Class OBJFlash
     End Function
 
     Public Overrides Function SetPageMarkerTag() As String
-        Dim st$ = "FLASH {"
-        Return st
+        Return "FLASH {"
     End Function
 
     Public Overrides Function Save(fio As KernFileIO.KernFileIO) As Boolean
@@ -365,8 +364,7 @@ Public Class OBJFlash
     End Function
 
     Public Overrides Function GetPresetName() As String
-        Dim st$ = "Flash"
-        Return st
+        Return "Flash"
     End Function
     Public Overrides Function GetPropertyClass() As Object
         Return m_netcomclass
