@@ -355,11 +355,11 @@ Public Class OBJFlash
 
     Public Overrides Function ExportToDHTML(fio As KernFileIO.KernFileIO, userid As String, strBaseParam As String) As Boolean
         If m_filename.Length = 0 Then Return True
-        Dim m_tabparams() As String
-        m_tabparams = VBHelpers.LMSplitString(strBaseParam, ",")
+        Dim tabparams() As String
+        tabparams = VBHelpers.LMSplitString(strBaseParam, ",")
         ' strBaseParam must hold at least seven comma-separated values; only the first seven are
         ' passed on.
-        fio.WriteString("LMObjects[objindex++] = LMFlash(" & m_tabparams(0) & "," & m_tabparams(1) & "," & m_tabparams(2) & "," & m_tabparams(3) & "," & m_tabparams(4) & "," & m_tabparams(5) & "," & m_tabparams(6) & ");")
+        fio.WriteString("LMObjects[objindex++] = LMFlash(" & tabparams(0) & "," & tabparams(1) & "," & tabparams(2) & "," & tabparams(3) & "," & tabparams(4) & "," & tabparams(5) & "," & tabparams(6) & ");")
         Return True
     End Function
 
